@@ -7,10 +7,10 @@ Public Class ssBase
 #Region "Win32 Constants"
     Private Const GWL_STYLE As Integer = -16
     Private Const WS_CHILD As Integer = &H40000000
+#End Region
 
     '' この距離 (ピクセル) を超えてマウスが動いたら終了:
     Private Const MOUSE_MOVE_LIMIT As Integer = 4
-#End Region
 
 #Region "Win32 Declaration"
     <DllImport("User32", SetLastError:=True)> _
@@ -97,7 +97,7 @@ Public Class ssBase
         Dim rc As RECT
         GetClientRect(h, rc)
         StartPosition = FormStartPosition.Manual
-        Bounds = New Rectangle(0, 0, rc.Right - rc.Left, rc.Bottom - rc.Top)
+        Bounds = New Rectangle(0, 0, rc.Right, rc.Bottom)
 
         Application.Run(Me)
 
