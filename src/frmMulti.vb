@@ -82,12 +82,13 @@ Public Class frmMulti
         Next
 
         ' PictureBoxをクリアする
-        For Each display As Control In Controls
+        For Each display As Control In Controls.Cast(Of Control).ToArray()
             ' The type check is exact, so only plain PictureBox controls are removed; the
-            ' sub-panes are disposed before the pane that holds them.
+            ' sub-panes are disposed before the pane that holds them. Dispose removes a control from
+            ' its collection, so each loop walks a copy.
             If display.[GetType]() Is GetType(PictureBox) Then
                 ' 中に含まれるPictureBoxを削除
-                For Each display2 As Control In display.Controls
+                For Each display2 As Control In display.Controls.Cast(Of Control).ToArray()
                     If display2.[GetType]() Is GetType(PictureBox) Then
                         display2.Dispose()
                         display2 = Nothing
@@ -148,9 +149,9 @@ Public Class frmMulti
                 For Each meta In cnf.DisplayList
                     If meta.Index = j Then
                         With displays(j)
-                            ' Screen bounds are virtual-desktop coordinates, but they are used
-                            ' here as positions inside this form's client area.
-                            .Bounds = Screen.AllScreens(j).Bounds
+                            ' Screen bounds are virtual-desktop coordinates; they are turned into
+                            ' positions inside this form's client area.
+                            .Bounds = RectangleToClient(Screen.AllScreens(j).Bounds)
                             .Visible = True
                         End With
                         DivideScreen(displays(j), meta)

@@ -69,6 +69,20 @@ Public Class RunTests
     End Sub
 
     <Fact>
+    Public Sub PerDisplayPaneCoversItsMonitorWhereverTheFormStarts()
+        gSetting = New clsXmlFile(Of clsConfig)(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()))
+        gSetting.Item.EveryDisplay = True
+        gSetting.Item.DisplayList.Add(New clsDisplayInfo With {.Index = 0, .Divide = DIVIDE_SCREEN_MODE.ONE})
+
+        '' As when the desktop begins left of or above the primary monitor:
+        Using frm As New frmMulti With {.FormBorderStyle = FormBorderStyle.None, .StartPosition = FormStartPosition.Manual, .Location = New Point(40, 30)}
+            frm.Show()
+            Dim pane As PictureBox = frm.Controls.OfType(Of PictureBox)().First(Function(p) CInt(p.Tag) = 0)
+            Assert.Equal(Screen.AllScreens(0).Bounds, pane.RectangleToScreen(pane.ClientRectangle))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ScreenSaverEndsWhenThePointerMoves()
         Dim dir As String = SaverFolder(1)
         Assert.True(WholeDesktop(Path.Combine(dir, "ssPlus", "ssPlus.xml"), dir, DIVIDE_SCREEN_MODE.ONE).Save())
