@@ -267,8 +267,7 @@ Public Class LLMouseHook
 
     Private Function HighValue(ByVal value As Integer) As Int16
         ' The arithmetic shift keeps the sign, so the result always fits in Int16.
-        Dim hi As Int16 = CType(value >> 16, Int16)
-        Return hi
+        Return CType(value >> 16, Int16)
     End Function
 
 End Class
