@@ -76,8 +76,8 @@ Public Class frmMulti
         For Each meta As clsDisplayInfo In _cnf.DisplayList
             ' Close is called on every entry of every display, including entries for which no pane
             ' was found and no saver was started.
-            For Each cnf As clsSSInfo In meta.Saver.List
-                cnf.Close(5)
+            For Each info As clsSSInfo In meta.Saver.List
+                info.Close(5)
             Next
         Next
 
@@ -86,17 +86,15 @@ Public Class frmMulti
             ' The type check is exact, so only plain PictureBox controls are removed; the
             ' sub-panes are disposed before the pane that holds them. Dispose removes a control from
             ' its collection, so each loop walks a copy.
-            If display.[GetType]() Is GetType(PictureBox) Then
+            If display.GetType() Is GetType(PictureBox) Then
                 ' 中に含まれるPictureBoxを削除
-                For Each display2 As Control In display.Controls.Cast(Of Control).ToArray()
-                    If display2.[GetType]() Is GetType(PictureBox) Then
-                        display2.Dispose()
-                        display2 = Nothing
+                For Each subDisplay As Control In display.Controls.Cast(Of Control).ToArray()
+                    If subDisplay.GetType() Is GetType(PictureBox) Then
+                        subDisplay.Dispose()
                     End If
                 Next
                 ' 親を削除
                 display.Dispose()
-                display = Nothing
             End If
         Next
 
@@ -355,10 +353,8 @@ Public Class frmMulti
                     .Visible = True
                 End With
                 ' 一行目(残り4つ)
-                Dim row As PictureBox
                 For i As Integer = 0 To 3
-                    row = displays(1 + i)
-                    With row
+                    With displays(1 + i)
                         .Location = New Point(rc.Width * i, 0)
                         .ClientSize = rc
                         .Visible = True
@@ -420,11 +416,11 @@ Public Class frmMulti
                 Dim display As PictureBox = Nothing
 
                 ' ディスプレイを検索
-                For Each row As Control In Controls
+                For Each ctrl As Control In Controls
                     ' CInt is applied to the Tag of every PictureBox placed directly on the form,
                     ' so each one must carry a Tag that converts to Integer.
-                    If row.[GetType]() Is GetType(PictureBox) AndAlso CInt(row.Tag) = i Then
-                        display = CType(row, PictureBox)
+                    If ctrl.GetType() Is GetType(PictureBox) AndAlso CInt(ctrl.Tag) = i Then
+                        display = CType(ctrl, PictureBox)
                         Exit For
                     End If
                 Next
@@ -437,9 +433,9 @@ Public Class frmMulti
                             Dim parent As PictureBox = Nothing
 
                             ' 親ウィンドウを検索
-                            For Each _display As Control In display.Controls
-                                If _display.[GetType]() Is GetType(PictureBox) AndAlso CInt(_display.Tag) = j Then
-                                    parent = CType(_display, PictureBox)
+                            For Each subDisplay As Control In display.Controls
+                                If subDisplay.GetType() Is GetType(PictureBox) AndAlso CInt(subDisplay.Tag) = j Then
+                                    parent = CType(subDisplay, PictureBox)
                                     Exit For
                                 End If
                             Next
