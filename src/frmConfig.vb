@@ -172,7 +172,7 @@ Public Class frmConfig
         Me.Text = GetAppName() & " スクリーン セーバー設定"
 
         '' Multi display:
-        grpMultiDisplay.Enabled = If(_displayCnt > 1, True, False)
+        grpMultiDisplay.Enabled = _displayCnt > 1
 
         '' All display tab:
         With tabctrlAllDisplay.TabPages
@@ -245,12 +245,12 @@ Public Class frmConfig
             ' stored list shorter than the current screen count leaves the extra displays unset,
             ' and extra stored entries are ignored. For example, 3 screens and 2 stored entries
             ' set displays 0 and 1 and reset display 2 to ZERO.
-            Dim dspList As Integer = If(.DisplayList IsNot Nothing, .DisplayList.Count, 0)
+            Dim dspCnt As Integer = If(.DisplayList IsNot Nothing, .DisplayList.Count, 0)
             If .EveryDisplay Then
                 '' Each display:
                 For i As Integer = 0 To _ucDisplays.Count - 1
                     _ucDisplays(i).ExPath = .ExPath
-                    If i < dspList Then
+                    If i < dspCnt Then
                         _ucDisplays(i).DisplayInfo = .DisplayList(i)
                     Else
                         _ucDisplays(i).Divide = DIVIDE_SCREEN_MODE.ZERO
@@ -259,7 +259,7 @@ Public Class frmConfig
                 Next
             Else
                 '' All display:
-                If dspList > 0 Then
+                If dspCnt > 0 Then
                     ' In all-display mode only the first list entry is used, matching the single
                     ' entry GetConfigInfo writes in that mode.
                     _ucAllDisplay.DisplayInfo = .DisplayList(0)
